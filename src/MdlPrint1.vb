@@ -430,7 +430,7 @@ Module MdlPrint1
                             If CultureDate(strDateTime) > Now Then
                                 Continue For
                             End If
-                            My.Computer.FileSystem.DeleteFile(finfojob.FullName, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+                            My.Computer.FileSystem.DeleteFile(finfojob.FullName, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
                         End If
                         objFile = My.Computer.FileSystem.GetFileInfo(PrinterJob)
                         If InStr(objFile.Name, ".") > 0 Then
@@ -938,7 +938,6 @@ Module MdlPrint1
             .CreateNoWindow = True
         End With
         Dim proc As Process = Process.Start(PI)
-        proc.CloseMainWindow()
         If portType = SystemPortType.SystemCOMPort Then
             CommandPath = "COM" & PORTNo
             ' Sets the serial port to 9600 baud, no parity, 8 data bits and 1 stop bit before the

@@ -24,6 +24,8 @@ Public Class frmMessageBox
             Me.TopMost = True
             CreateErrorMessage()
             Me.Focus()
+        ElseIf OpenType = 0 Then
+            SetControlsProperties()
         End If
 
         Me.Text = GLOBAL_HashTable(HTKey.AppName)
@@ -39,7 +41,7 @@ Public Class frmMessageBox
                     GLOBAL_iMsgBoxResult = 1000
                     Me.Close()
                 End If
-            ElseIf e.KeyValue = 67 And e.Control = True Then
+            ElseIf e.KeyCode = Keys.C And e.Control = True Then
                 '> CTRL+C on Error Message...
                 Clipboard.SetText("Source: SyveRio® FusionERP 8" & vbCrLf & _
                                   "-------------------------" & vbCrLf & _
@@ -156,6 +158,28 @@ Public Class frmMessageBox
             picDisplay.Width = 45
             picDisplay.Height = 45
         End If
+
+        '> Buttons of the MessageBoxType, each with its text and its result as Tag...
+        Dim arrResults() As fusMessageBoxResult
+        Select Case etMessageBoxType
+            Case MessageBoxType.fusYesNo : arrResults = {fusMessageBoxResult.fusYes, fusMessageBoxResult.fusNo}
+            Case MessageBoxType.fusAbortRetryIgnore : arrResults = {fusMessageBoxResult.fusAbort, fusMessageBoxResult.fusRetry, fusMessageBoxResult.fusIgnore}
+            Case MessageBoxType.fusShutdownExitCancel : arrResults = {fusMessageBoxResult.fusShutdown, fusMessageBoxResult.fusExit, fusMessageBoxResult.fusCancel}
+            Case MessageBoxType.fusConfigureLocate : arrResults = {fusMessageBoxResult.fusConfigure, fusMessageBoxResult.fusLocate}
+            Case MessageBoxType.fusOKCancel : arrResults = {fusMessageBoxResult.fusOK, fusMessageBoxResult.fusCancel}
+            Case MessageBoxType.fusExitOnly : arrResults = {fusMessageBoxResult.fusExit}
+            Case MessageBoxType.fusOkExit : arrResults = {fusMessageBoxResult.fusOK, fusMessageBoxResult.fusExit}
+            Case Else : arrResults = {fusMessageBoxResult.fusOK}
+        End Select
+        Dim arrButtons() As Button = {cmdButton1, cmdButton2, cmdButton3, cmdButton4}
+        ' In the order of fusMessageBoxResult.
+        Dim arrTexts() As String = {msg_strOK, msg_strYes, msg_strNo, msg_strAbort, msg_strRetry, msg_strIgnore, msg_strShutdown, msg_strExit, msg_strCancel, msg_strConfigure, msg_strLocate}
+        For i As Integer = 0 To arrResults.Length - 1
+            arrButtons(i).Text = arrTexts(arrResults(i))
+            arrButtons(i).Tag = arrResults(i)
+            arrButtons(i).Visible = True
+        Next
+        cmdButton1.Focus()
 
     End Sub
 
