@@ -44,10 +44,7 @@ Public Class DirectTests
         Next
         Using objProgram As Process = Process.Start(New ProcessStartInfo("mono", "TalvoZo.exe") With {.WorkingDirectory = strProgram, .UseShellExecute = False})
             Try
-                For i As Integer = 1 To 300
-                    If Shop.DeviceText("Kitchen") = strExpected Then Exit For
-                    Threading.Thread.Sleep(100)
-                Next
+                Shop.WaitUntil(Function() Shop.DeviceText("Kitchen") = strExpected, 30)
                 Assert.AreEqual(strExpected, Shop.DeviceText("Kitchen"))
                 Assert.IsEmpty(Directory.GetFiles(strShared & "\FR6Till1"))
                 Assert.IsFalse(objProgram.HasExited)

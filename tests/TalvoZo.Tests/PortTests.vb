@@ -10,19 +10,12 @@ Public Class PortTests
         Shop.NewDeviceFile("COM1")
     End Sub
 
-    Private Sub WaitUntil(ByVal bDone As Func(Of Boolean))
-        For i As Integer = 1 To 100
-            If bDone() Then Exit Sub
-            Threading.Thread.Sleep(100)
-        Next
-    End Sub
-
     <Test()>
     Public Sub ComJobGoesThroughCmdToThePort()
         Shop.AddDevice(1, "Counter", 212, iDevicePort:=1)
         Dim strJob As String = Shop.Drop("Counter.K001.txt", "to the serial port" & vbCrLf)
         KOTPrintFromFile()
-        WaitUntil(Function() Shop.DeviceText("COM1") <> "" And Directory.GetFiles(Shop.SpoolFolder()).Length = 0)
+        Shop.WaitUntil(Function() Shop.DeviceText("COM1") <> "" And Directory.GetFiles(Shop.SpoolFolder()).Length = 0)
         Assert.AreEqual("to the serial port" & vbCrLf, Shop.DeviceText("COM1"))
         Assert.IsEmpty(Directory.GetFiles(Shop.SpoolFolder()))
     End Sub
@@ -81,7 +74,7 @@ Public Class PortTests
         SetBarcodeDetails("Till1")
         Dim strLabel As String = Shop.Drop("Zebra.b001.txt", "^XA label ^XZ")
         BarcodePrintFromFile()
-        WaitUntil(Function() Not File.Exists(strLabel) And Shop.DeviceText("COM1") <> "")
+        Shop.WaitUntil(Function() Not File.Exists(strLabel) And Shop.DeviceText("COM1") <> "")
         Assert.AreEqual("^XA label ^XZ", Shop.DeviceText("COM1"))
         Assert.IsFalse(File.Exists(strLabel))
         ' Till2's printer belongs to Till2, so this station (Till1) leaves its labels.

@@ -92,13 +92,20 @@ Module Shop
     ''' The newest job of the queue once it has more than iBefore jobs, or "" after 10 seconds.
     ''' </summary>
     Public Function WaitForQueue(ByVal strQueue As String, ByVal iBefore As Integer) As String
-        For i As Integer = 1 To 100
-            Dim arrFiles() As String = QueueFiles(strQueue)
-            If arrFiles.Length > iBefore Then Return File.ReadAllText(arrFiles.Last())
+        WaitUntil(Function() QueueFiles(strQueue).Length > iBefore)
+        Dim arrFiles() As String = QueueFiles(strQueue)
+        Return If(arrFiles.Length > iBefore, File.ReadAllText(arrFiles.Last()), "")
+    End Function
+
+    ''' <summary>
+    ''' Polls bDone every 100 ms until it holds or iSeconds have gone by.
+    ''' </summary>
+    Public Sub WaitUntil(ByVal bDone As Func(Of Boolean), Optional ByVal iSeconds As Integer = 10)
+        For i As Integer = 1 To iSeconds * 10
+            If bDone() Then Exit Sub
             Threading.Thread.Sleep(100)
         Next
-        Return ""
-    End Function
+    End Sub
 
     Public Function LogLength() As Long
         Dim strLog As String = Path.Combine(Application.StartupPath, "Error.Log")
