@@ -52,8 +52,8 @@ Module Extentions
     <System.Runtime.CompilerServices.Extension()>
     Public Function ReplaceLastOccurrence(ByVal Source As String, ByVal Find As String, ByVal Replace As String) As String
         Dim place As Integer = Source.LastIndexOf(Find)
-        ' When Find does not occur the result is String.Empty, not Source.
-        If place = -1 Then Return String.Empty
+        ' When Find does not occur Source comes back unchanged.
+        If place = -1 Then Return Source
         Dim output As String = Source.Remove(place, Find.Length).Insert(place, Replace)
         Return output
     End Function

@@ -729,8 +729,8 @@ Module MdlPrint1
     End Sub
     ''' <summary>
     ''' Renames the job so it ends in "1" ("L.b.txt" becomes "L.b.tx1"), so it no longer matches
-    ''' "*.txt" in later scans while it prints. RenameFile throws if that name already exists, and
-    ''' nothing in this method catches it.
+    ''' "*.txt" in later scans while it prints; a failed PNT or Default print names it back. RenameFile
+    ''' throws if that name already exists, and nothing in this method catches it.
     ''' </summary>
     Private Function DOSBarcodePrinting(ByVal PrinterName As String, ByVal FileName As String, ByVal Name As String, ByVal Timeout As Integer) As Boolean
         Dim filen As String = ""
@@ -759,21 +759,25 @@ Module MdlPrint1
                 File.Delete(filen)
                 Return True
             Else
+                My.Computer.FileSystem.RenameFile(filen, Name)
                 logger.Log(My.Resources.TalvoZo.UnableToPrint & " PNT" & PortNumber, LogType.Message)
                 Return False
             End If
         ElseIf InStr(brcdtype, "Default") > 0 Then
             Dim PS As New System.Drawing.Printing.PrinterSettings
-            RawPrinterHelper.SendFileToPrinter(PS.PrinterName, filen, PName)
+            If RawPrinterHelper.SendFileToPrinter(PS.PrinterName, filen, PName) = False Then
+                My.Computer.FileSystem.RenameFile(filen, Name)
+                logger.Log(My.Resources.TalvoZo.UnableToPrint & " " & PS.PrinterName, LogType.Message)
+                Return False
+            End If
             System.Threading.Thread.Sleep(1000)
             File.Delete(filen)
             Return True
         End If
     End Function
     ''' <summary>
-    ''' Always returns True. The renamed .tx1 file is deleted only when PrintHtmlFile reports
-    ''' success. Otherwise it stays under that name and later scans, which look only for "*.txt",
-    ''' never pick it up.
+    ''' Returns what PrintHtmlFile reports. The renamed .tx1 file is deleted on success; otherwise it
+    ''' goes back to its .txt name so a later scan retries it.
     ''' </summary>
     Private Function HTMLPrinting(ByVal PrinterName As String, ByVal FileName As String, ByVal Name As String, ByVal Timeout As Integer) As Boolean
         Dim ds As New DataSet
@@ -799,12 +803,15 @@ Module MdlPrint1
                 System.IO.File.Delete(filen)
             Catch ex As Exception
             End Try
+        ElseIf My.Computer.FileSystem.FileExists(filen) Then
+            My.Computer.FileSystem.RenameFile(filen, Name)
         End If
-        Return True
+        Return bResult
     End Function
     ''' <summary>
     ''' Looks up the device's port by OPOSName, renames the job to its "...1" form, and sends it to
-    ''' that port. With no matching row the port type is empty and the function returns False.
+    ''' that port. With no matching row the port type is empty, the job goes back to its .txt name
+    ''' and the function returns False.
     ''' </summary>
     Private Function DOSPrinting(ByVal PrinterName As String, ByVal FileName As String, ByVal Name As String, ByVal Timeout As Integer) As Boolean
         Dim ds As New DataSet
@@ -893,7 +900,11 @@ Module MdlPrint1
                 End Try
             Else
                 Dim PS As New System.Drawing.Printing.PrinterSettings
-                RawPrinterHelper.SendFileToPrinter(PS.PrinterName, filen, PName)
+                If RawPrinterHelper.SendFileToPrinter(PS.PrinterName, filen, PName) = False Then
+                    My.Computer.FileSystem.RenameFile(filen, Name)
+                    logger.Log(My.Resources.TalvoZo.UnableToPrint & " " & PS.PrinterName, LogType.Message)
+                    Return False
+                End If
                 System.Threading.Thread.Sleep(1000)
                 Try
                     System.IO.File.Delete(filen)
@@ -901,6 +912,8 @@ Module MdlPrint1
                 End Try
             End If
             Return True
+        ElseIf My.Computer.FileSystem.FileExists(filen) Then
+            My.Computer.FileSystem.RenameFile(filen, Name)
         End If
     End Function
 #Region "customer print"

@@ -35,8 +35,12 @@ Public Class HtmlTests
         Shop.AddDevice(1, "Nowhere", 737)
         Dim strJob As String = Shop.Drop("Nowhere.K001.txt", "lost")
         Dim lLog As Long = Shop.LogLength()
+        Dim shown As Func(Of String) = Shop.OnDialog(Sub(frm) frm.cmdButton1.PerformClick())
         KOTPrintFromFile()
-        StringAssert.Contains(Global.TalvoZo.My.Resources.TalvoZo.UnableToPrint & " Nowhere", Shop.LogSince(lLog))
-        Assert.IsTrue(File.Exists(strJob.Substring(0, strJob.Length - 1) & "1"))
+        StringAssert.StartsWith("Unable to Print with Nowhere", shown())
+        Dim strLog As String = Shop.LogSince(lLog)
+        StringAssert.Contains(Global.TalvoZo.My.Resources.TalvoZo.UnableToPrint & " Nowhere", strLog)
+        StringAssert.Contains(Global.TalvoZo.My.Resources.TalvoZo.PrinterPortProblem, strLog)
+        Assert.IsTrue(File.Exists(strJob))
     End Sub
 End Class

@@ -51,15 +51,30 @@ Public Class PortTests
         Assert.IsEmpty(Directory.GetFiles(Shop.SpoolFolder()))
     End Sub
 
+    ''' <summary>
+    ''' A job that reaches no printer stays under its .txt name for the next scan, and the dialog
+    ''' shows: on PNT7, on a device without a port row, on a default printer that refuses jobs, and a
+    ''' barcode label on PNT7.
+    ''' </summary>
     <Test()>
     Public Sub MissingPrinterPutsTheJobBack()
         Shop.AddDevice(1, "Counter", 212, iDevicePort:=6)
-        Dim strJob As String = Shop.Drop("Counter.K001.txt", "nowhere")
+        Shop.AddDevice(2, "NoPort", 212, iDevicePort:=9)
+        Shop.AddDevice(3, "Office", 212, iDevicePort:=5)
+        Shop.AddStation(1, "Till1", DBNull.Value, 9)
+        Shop.AddBarcodePrinter(9, "Zebra", 6, 1)
+        SetBarcodeDetails("Till1")
         Dim lLog As Long = Shop.LogLength()
-        Dim shown As Func(Of String) = Shop.OnDialog(Sub(frm) frm.cmdButton1.PerformClick())
-        KOTPrintFromFile()
-        StringAssert.StartsWith("Unable to Print with Counter", shown())
-        Assert.IsTrue(File.Exists(strJob))
+        For Each strName As String In {"Counter.K001.txt", "NoPort.K002.txt", "Office.K003.txt", "Zebra.b004.txt"}
+            Dim strJob As String = Shop.Drop(strName, "nowhere")
+            Dim shown As Func(Of String) = Shop.OnDialog(Sub(frm) frm.cmdButton1.PerformClick())
+            Process.Start("cupsreject", "Default").WaitForExit()
+            If strName.StartsWith("Zebra") Then BarcodePrintFromFile() Else KOTPrintFromFile()
+            Process.Start("cupsaccept", "Default").WaitForExit()
+            StringAssert.StartsWith("Unable to Print with " & strName.Split("."c)(0), shown(), strName)
+            Assert.AreEqual({strName}, Directory.GetFiles(Shop.SpoolFolder()).Select(AddressOf Path.GetFileName), strName)
+            File.Delete(strJob)
+        Next
         Dim strLog As String = Shop.LogSince(lLog)
         StringAssert.Contains(Global.TalvoZo.My.Resources.TalvoZo.UnableToPrint & " PNT7", strLog)
         StringAssert.Contains(Global.TalvoZo.My.Resources.TalvoZo.PrinterPortProblem, strLog)

@@ -91,4 +91,10 @@ Public Class StartTests
         Assert.AreEqual("4", ReturnIDDesc("StationMaster", "StationID", "StationName", "O'Brien Till"))
         Assert.AreEqual("", ReturnIDDesc("StationMaster", "StationID", "StationName", "Nobody"))
     End Sub
+
+    <Test()>
+    Public Sub ReplaceLastOccurrenceKeepsTextWithoutTheSearch()
+        Assert.AreEqual("a.b.tx1", "a.b.txt".ReplaceLastOccurrence("t", "1"))
+        Assert.AreEqual("a.b.txt", "a.b.txt".ReplaceLastOccurrence("dxt", "1"))
+    End Sub
 End Class
