@@ -175,6 +175,7 @@ Public Module mdlStandard
             Else
                 frmFadeForm.ShowDialog()
             End If
+            frmFadeForm.Dispose()
             Return GLOBAL_iMsgBoxResult
         Catch ex As Exception
         End Try
@@ -233,8 +234,10 @@ Public Module mdlStandard
             oRegistryKey = oRegistryBaseKey.OpenSubKey(Key)
             If Not oRegistryKey Is Nothing Then
                 sValue = oRegistryKey.GetValue(ValueName)
+                oRegistryKey.Close()
             End If
         Catch e As Exception
+            ErrInfo = e.Message
         Finally
         End Try
         Return sValue
@@ -418,6 +421,7 @@ ErrFunc:
                     Dim client As New TalvoZo.IxrinixService.Service1Client()
                     SetEndPointAddress(client, DirectServicePath)
                     client.GetServerAndDB(ServName, DBName, ServAuthMode)
+                    client.Close()
                 Catch ex As Exception
 
                 End Try

@@ -716,6 +716,13 @@ Module MdlPrint1
                         Printer.Close()
                     Catch ex1 As Exception
                     End Try
+                Finally
+                    ' However the scan ends, an exception other than PosControlException included, a
+                    ' claim still held is given back.
+                    If Printer IsNot Nothing AndAlso Printer.Claimed Then
+                        Printer.Release()
+                        Printer.Close()
+                    End If
                 End Try
             Else
                 ErrorTimerTop = 0
@@ -927,8 +934,10 @@ Module MdlPrint1
     Private Sub objPrintDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Dim charsFitted As Integer = 0
         Dim linesFilled As Integer = 0
-        e.Graphics.MeasureString(fileContents, New Font("Microsoft Sans Serif", 9), e.MarginBounds.Size, StringFormat.GenericTypographic, charsFitted, linesFilled)
-        e.Graphics.DrawString(fileContents, New Font("Microsoft Sans Serif", 9), Brushes.Black, e.MarginBounds, StringFormat.GenericTypographic)
+        Using fntPage As New Font("Microsoft Sans Serif", 9)
+            e.Graphics.MeasureString(fileContents, fntPage, e.MarginBounds.Size, StringFormat.GenericTypographic, charsFitted, linesFilled)
+            e.Graphics.DrawString(fileContents, fntPage, Brushes.Black, e.MarginBounds, StringFormat.GenericTypographic)
+        End Using
         ' charsFitted comes from MeasureString with the same font, bounds and format as
         ' DrawString, so the cut falls exactly where the drawn page ended.
         fileContents = fileContents.Substring(charsFitted)

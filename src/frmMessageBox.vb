@@ -215,6 +215,11 @@ Public Class frmMessageBox
 
                 Catch ex As Exception
                     'Supress this...
+                Finally
+                    If cmdNew IsNot Nothing Then
+                        cmdNew.Connection.Dispose()
+                        cmdNew.Dispose()
+                    End If
                 End Try
             End If
             'Terminate Application...
@@ -283,13 +288,15 @@ Public Class frmMessageBox
 
         Dim g As Graphics = e.Graphics
         Dim linGrBrush As New Drawing2D.LinearGradientBrush(New Point(0, 10), New Point(10, 20), Color.Transparent, Color.Transparent)
+        Dim brCaption As New SolidBrush(lblCaption.ForeColor)
 
         g.FillRectangle(linGrBrush, lblCaption.ClientRectangle)
         ' The x positions 1, 59 and 72 put the smaller mark just after the first word.
-        g.DrawString("SyveRio", Me.topFont, New Pen(lblCaption.ForeColor).Brush, 1, 6)
-        g.DrawString("®", Me.detailFont, New Pen(lblCaption.ForeColor).Brush, 59, 5)
-        g.DrawString("FusionERP 8", Me.topFont, New Pen(lblCaption.ForeColor).Brush, 72, 6)
+        g.DrawString("SyveRio", Me.topFont, brCaption, 1, 6)
+        g.DrawString("®", Me.detailFont, brCaption, 59, 5)
+        g.DrawString("FusionERP 8", Me.topFont, brCaption, 72, 6)
         linGrBrush.Dispose()
+        brCaption.Dispose()
 
     End Sub
 
