@@ -1,5 +1,4 @@
 Imports System.Runtime.CompilerServices
-Imports VB = Microsoft.VisualBasic
 Module Extentions
     <Extension()>
     Public Function GetCssClass(alignment As Opos2Html.Alignment) As String

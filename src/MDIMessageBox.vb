@@ -319,19 +319,11 @@ ErrFunc:
     End Function
 
     Public Sub GetHashData()
-        Dim strServerName As String = ""
         Dim strConfigFile As String = ""
-        Dim flgEncrypt = False
-        Dim strPassword As String = ""
-        Dim strDBName As String = ""
-        Dim strStudentPassword As String = ""
-        Dim strCode As String = ""
-        Dim strApplicationSetting As String = ""
         log4net.Config.XmlConfigurator.Configure()
         HashTableAddOrUpdate(HTKey.PrintFormat, 284)
         HashTableAddOrUpdate(HTKey.AppName, "SyveRio® Printing")
         HashTableAddOrUpdate(HTKey.DateDefaultCentury, "20")
-        strStudentPassword = ""
 
         strConfigFile = My.Application.Info.DirectoryPath & "\" & My.Application.Info.AssemblyName & ".exe." & "config"
 
@@ -378,7 +370,7 @@ ErrFunc:
                 strMachineName = clsDataAccess.ExecuteScalar(GLOBAL_HashTable(HTKey.ConnectionString).ToString, "Select ServerProperty('machinename')")
                 HashTableAddOrUpdate(HTKey.ServerMachineName, strMachineName)
 
-                HashTableAddOrUpdate(HTKey.ComputerName, My.Computer.Name.ToString)
+                HashTableAddOrUpdate(HTKey.ComputerName, My.Computer.Name)
                 If GLOBAL_HashTable(HTKey.ComputerName) = strMachineName Then
                     HashTableAddOrUpdate(HTKey.IsServer, True)
                     HashTableAddOrUpdate(HTKey.ServerLocation, Application.StartupPath & "\FR6Share" & "\")

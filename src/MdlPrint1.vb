@@ -336,7 +336,7 @@ Module MdlPrint1
                         ' timeout, or 0 for the first.
                         Timeout = CInt(counter / 500 * 1200)
                     End If
-                    If DOSBarcodePrinting(PrintDocument, dirs(i).FullName.ToString, dirs(i).Name.ToString, Timeout) = True Then
+                    If DOSBarcodePrinting(PrintDocument, dirs(i).FullName, dirs(i).Name, Timeout) = True Then
                         ErrorTimerTop = 0
                     Else
                         logger.Log(My.Resources.TalvoZo.PrintingError + " : " + My.Resources.TalvoZo.PrinterPortProblem, LogType.Message)
@@ -439,7 +439,6 @@ Module MdlPrint1
                             ' down to its first letter.
                             PrintFormat = Left(objFile.Name.Split(".")(1), 3)
                             If PrintFormat.ToLower <> "pre" Then
-                                PrintFormat = ""
                                 PrintFormat = Left(objFile.Name.Split(".")(1), 1)
                             End If
                             ' Barcode jobs share this folder but are printed only by
@@ -490,9 +489,9 @@ Module MdlPrint1
                             counter = CInt(dirs(i).Length)
                             If counter > 0 Then
                                 ' For example, 2500 bytes gives 2500 / 1000 * 1200 = 3000 ms.
-                                Timeout = CInt(counter / 1000 * 1200 * IIf(counter > 4000, 1, 1))
+                                Timeout = CInt(counter / 1000 * 1200)
                             End If
-                            If DOSPrinting(PrintDocument, dirs(i).FullName.ToString, dirs(i).Name.ToString, Timeout) = True Then
+                            If DOSPrinting(PrintDocument, dirs(i).FullName, dirs(i).Name, Timeout) = True Then
                                 ErrorTimerTop = 0
                             Else
                                 logger.Log(My.Resources.TalvoZo.PrintingError + " : " + My.Resources.TalvoZo.PrinterPortProblem, LogType.Message)
@@ -510,9 +509,9 @@ Module MdlPrint1
                         ElseIf PrintDriverType = 737 Then
                             counter = CInt(dirs(i).Length)
                             If counter > 0 Then
-                                Timeout = CInt(counter / 1000 * 1200 * IIf(counter > 4000, 1, 1))
+                                Timeout = CInt(counter / 1000 * 1200)
                             End If
-                            If HTMLPrinting(PrintDocument, dirs(i).FullName.ToString, dirs(i).Name.ToString, Timeout) = True Then
+                            If HTMLPrinting(PrintDocument, dirs(i).FullName, dirs(i).Name, Timeout) = True Then
                                 ErrorTimerTop = 0
                             Else
                                 logger.Log(My.Resources.TalvoZo.PrintingError + " : " + My.Resources.TalvoZo.PrinterPortProblem, LogType.Message)
@@ -787,7 +786,6 @@ Module MdlPrint1
     ''' goes back to its .txt name so a later scan retries it.
     ''' </summary>
     Private Function HTMLPrinting(ByVal PrinterName As String, ByVal FileName As String, ByVal Name As String, ByVal Timeout As Integer) As Boolean
-        Dim ds As New DataSet
         Dim PName As String = ""
         Dim filen As String = ""
         PName = Name.Substring(0, Name.Length - 1) + "1"

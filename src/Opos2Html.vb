@@ -31,7 +31,7 @@ Public Class Opos2Html
             Dim etFont As Font = Font.Normal
             Dim strText As String = Regex.Replace(strLine, ChrW(27) & "\|[^A-Z]*[A-Z]",
                 Function(m As Match)
-                    Select Case ChrW(27) & m.Value.Substring(1)
+                    Select Case m.Value
                         Case OPOS_LeftAlign : etAlignment = Alignment.Left
                         Case OPOS_CenterAlign : etAlignment = Alignment.Center
                         Case OPOS_RightAlign : etAlignment = Alignment.Right

@@ -148,7 +148,7 @@ Public Class frmMessageBox
         lblMessage.Text = FindCodeAtPosition(sCode, "~", 3)
         iType = Val(FindCodeAtPosition(sCode, "~", 4))
         lblMessage.Tag = FindCodeAtPosition(sCode, "~", 5)
-        etMessageBoxType = CInt(iType)
+        etMessageBoxType = iType
 
         If Trim(sBmp) <> "" Then
             picDisplay.Load(sBmp)
@@ -276,11 +276,10 @@ Public Class frmMessageBox
 
     Private Sub lblMessage_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lblMessage.LinkClicked
         '> Clicking the "Error Log" opens the log file...
-        Dim oProcess As System.Diagnostics.Process
         '> Check for log file...
         If fsoFile.FileExists(My.Application.Info.DirectoryPath & "\Error.Log") Then
             ' Opens the log with its associated program. Nothing happens if the file is missing.
-            oProcess = Process.Start(My.Application.Info.DirectoryPath & "\Error.Log")
+            Process.Start(My.Application.Info.DirectoryPath & "\Error.Log")
         End If
     End Sub
 
