@@ -1,7 +1,7 @@
 Imports System.Xml.Linq
 
 ''' <summary>
-''' Job 2: direct mode, where the program reads the shop database through the Ixrinix service. The
+''' Direct mode, where the program reads the shop database through the Ixrinix service. The
 ''' program starts as a user starts it (mono TalvoZo.exe, its My application and frmMain) in a
 ''' process of its own, from a copy of its folder whose config sets DirectServicePath and
 ''' DirectSharedFolder.

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 6: jobs of DriverType 737 printed as HTML pages through the shell's "printto".
+''' Jobs of DriverType 737 printed as HTML pages through the shell's "printto".
 ''' </summary>
 <TestFixture()>
 Public Class HtmlTests

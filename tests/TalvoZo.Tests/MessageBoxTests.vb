@@ -1,7 +1,7 @@
 Imports System.Reflection
 
 ''' <summary>
-''' Job 11, the message box (OpenType 0), and Ctrl+C on the print error dialog.
+''' The message box (OpenType 0), and Ctrl+C on the print error dialog.
 ''' </summary>
 <TestFixture()>
 Public Class MessageBoxTests

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 3, 4, 7 and 9: KOT and bill jobs on POS for .NET devices (DriverType 211), scheduled jobs,
+''' KOT and bill jobs on POS for .NET devices (DriverType 211), scheduled jobs,
 ''' the print error dialog and the poll loop.
 ''' </summary>
 <TestFixture()>

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 5 and 8: DOS mode (DriverType 212) through ports and Windows printers, and barcode labels.
+''' DOS mode (DriverType 212) through ports and Windows printers, and barcode labels.
 ''' FormatMaster (Shop.Reset): 1 COM1, 2 LPT1, 3 PNT1, 4 PNT2, 5 Default, 6 PNT7 (no such printer).
 ''' </summary>
 <TestFixture()>

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 1 (start in SQL Server mode), the barcode details of the station and the look-ups.
+''' The start in SQL Server mode, the barcode details of the station and the look-ups.
 ''' </summary>
 <TestFixture()>
 Public Class StartTests
